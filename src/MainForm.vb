@@ -38,7 +38,7 @@ Public Class MainForm
             Directory.CreateDirectory(Location)
 
             Dim x2filer As New System.IO.FileStream(outy, IO.FileMode.Open)
-            Dim x2filew As New System.IO.FileStream(Location & "\" & Mid(outy, InStrRev(outy, "\")) & "d", IO.FileMode.Create)
+            Dim x2filew As New System.IO.FileStream(Location & "\" & Mid(outy, InStrRev(outy, Path.DirectorySeparatorChar)) & "d", IO.FileMode.Create)
             encodec = &HDB : Dim stlen As Long = x2filer.Length
             Dim totalstreamd As Object = ""
             Dim i As Object
@@ -72,7 +72,7 @@ Public Class MainForm
                 If Len(datp) > 1 And CBool(pos > 1) Then
                     datsize = Mid(datp, InStr(datp, " ", CompareMethod.Text))
                     x2datarec = New datrec
-                    datp = Mid(datp, 1, InStr(datp, " ", CompareMethod.Text))
+                    datp = Mid(datp, 1, InStr(datp, " ", CompareMethod.Text) - 1)
                     x2datarec.FileName = datp
                     x2datarec.Size = datsize
                     x2datarec.StartPosition = filesize
@@ -132,7 +132,8 @@ Public Class MainForm
 
             x2datar.Close()
 
-            If OverWriteAll <> MsgBoxResult.No Then
+            If ModderStatus.Panels(0).Text = "DAT unpack failed." Then
+            ElseIf OverWriteAll <> MsgBoxResult.No Then
                 ModderStatus.Panels(0).Text = "DAT unpack done."
             Else
                 ModderStatus.Panels(0).Text = "DAT unpack canceled."
@@ -203,7 +204,7 @@ Public Class MainForm
                 If Len(datp) > 1 And CBool(pos > 1) Then
                     datsize = Mid(datp, InStr(datp, " ", CompareMethod.Text))
                     x2datarec = New datrec
-                    datp = Mid(datp, 1, InStr(datp, " ", CompareMethod.Text))
+                    datp = Mid(datp, 1, InStr(datp, " ", CompareMethod.Text) - 1)
                     x2datarec.FileName = datp
                     x2datarec.Size = datsize
                     x2datarec.StartPosition = filesize
@@ -213,7 +214,7 @@ Public Class MainForm
                 pos = pos + 1
             Loop
 
-            datp = Mid(outy, 1, InStrRev(outy, "\"))
+            datp = Mid(outy, 1, InStrRev(outy, Path.DirectorySeparatorChar))
 
             Dim x2datae As System.IO.FileStream
 
@@ -240,7 +241,7 @@ Public Class MainForm
 
             Next
             x2datp.Close()
-            ModderStatus.Panels(0).Text = "DAT repack done."
+            If ModderStatus.Panels(0).Text <> "DAT repack failed." Then ModderStatus.Panels(0).Text = "DAT repack done."
             ModderStatus.Panels(1).Text = ""
             X2ModderReady()
         End If
@@ -601,8 +602,9 @@ Public Class MainForm
 
             If Len(catline) > 1 And CBool(fsize > 1) Then
                 catline = Mid(catline, 1, InStr(catline, " ", CompareMethod.Text))
-                If IO.File.Exists(catline) Then
-                    IsFileExisting = New IO.FileStream(catline, IO.FileMode.Open)
+                Dim entry As String = Mid(FileName, 1, InStrRev(FileName, Path.DirectorySeparatorChar)) & RTrim(catline)
+                If IO.File.Exists(entry) Then
+                    IsFileExisting = New IO.FileStream(entry, IO.FileMode.Open)
                 Else
                     MsgBox(("File " & catline & " does not exist."), MsgBoxStyle.Critical, "Error")
                     ModderStatus.Panels(0).Text = FileName & " rebuid failed."

@@ -1,8 +1,11 @@
+' Windows Forms and libgdiplus under Mono take one test at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Clicks a button of the program and answers the dialogs its Click handler opens, in order: a
 ''' path for a file dialog, "Yes", "No" or "OK" for a message box, "OK" for the folder dialog
 ''' (whose SelectedPath the test sets before). A dialog with no answer left is closed.
-''' Returns each dialog met, as "caption: message".
+''' Returns each message box met, as "caption: message".
 ''' </summary>
 Friend Module Dialogs
 
@@ -17,15 +20,17 @@ Friend Module Dialogs
                     If dialog Is button.FindForm() OrElse answered.Contains(dialog) Then Continue For
                     answered.Add(dialog)
                     Dim message = dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                    met.Add(dialog.Text & ": " & If(message Is Nothing, "", message.GetValue(dialog)))
+                    If message IsNot Nothing Then met.Add(dialog.Text & ": " & message.GetValue(dialog))
                     If pending.Count = 0 Then
                         dialog.Close()
-                    ElseIf dialog.Text = "Open" Then
-                        Find(Of ComboBox)(dialog, Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = pending.Dequeue()
-                        Find(Of Button)(dialog, Function(b) b.Text = "Open").PerformClick()
                     Else
                         Dim answer = pending.Dequeue()
-                        Find(Of Button)(dialog, Function(b) b.Text = answer).PerformClick()
+                        If dialog.Text = "Open" Then
+                            Find(Of ComboBox)(dialog, Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = answer
+                            answer = "Open"
+                        End If
+                        ' Clicked after the tick, so that a dialog this click opens is answered too.
+                        dialog.BeginInvoke(New MethodInvoker(AddressOf Find(Of Button)(dialog, Function(b) b.Text = answer).PerformClick))
                     End If
                 Next
             End Sub
