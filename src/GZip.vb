@@ -13,45 +13,40 @@ Module GZip
             ByVal src As Byte(), ByVal srcLen As Integer) _
             As Integer
 
+    ' The strings hold one byte a character, with character codes 0 to 255.
+    Private ReadOnly Latin1 As Text.Encoding = Text.Encoding.GetEncoding(28591)
+
     Public Function CompressString(ByVal src As String) As String
 
         Dim dstLen, srcLen As Integer
-        Dim DestVarPtr, SrcVarPtr As IntPtr
-        Dim DestVar, SrcDest As String
+        Dim DestVar As Byte()
 
         ' Len returns 0 for Nothing, so a missing string is sized like an empty one.
         srcLen = Len(src)
 
         ' Capacity is the input length plus 1% plus 12, so 1000 characters gives 1022 and an empty
         ' string gives 12.
-        DestVar = New String(vbNullChar, CInt(srcLen + srcLen * 0.01 + 12))
+        DestVar = New Byte(CInt(srcLen + srcLen * 0.01 + 12) - 1) {}
 
         dstLen = DestVar.Length
-        SrcVarPtr = Runtime.InteropServices.Marshal.StringToBSTR(src)
-        DestVarPtr = Runtime.InteropServices.Marshal.StringToBSTR(DestVar)
+        compress2(DestVar, dstLen, Latin1.GetBytes(src & ""), srcLen, 5)
 
-        SrcDest = Runtime.InteropServices.Marshal.PtrToStringBSTR(DestVarPtr)
-
-        Return Left(SrcDest, dstLen)
+        Return Latin1.GetString(DestVar, 0, dstLen)
 
     End Function
 
     Public Function DecompressString(ByVal src As String, _
                                      ByVal OrigSize As Integer) As String
 
-        Dim DestVar, SrcDest As String
-        Dim DestVarPtr, SrcVarPtr As IntPtr
+        Dim DestVar As Byte()
+        Dim dstLen As Integer = OrigSize
 
-        ' OrigSize must be zero or more, because a negative count makes the String constructor
-        ' throw.
-        DestVar = New String(vbNullChar, OrigSize)
+        ' OrigSize must be zero or more, because a negative count makes the array's size throw.
+        DestVar = New Byte(OrigSize - 1) {}
 
-        SrcVarPtr = Runtime.InteropServices.Marshal.StringToBSTR(src)
-        DestVarPtr = Runtime.InteropServices.Marshal.StringToBSTR(DestVar)
+        uncompress(DestVar, dstLen, Latin1.GetBytes(src & ""), Len(src))
 
-        SrcDest = Runtime.InteropServices.Marshal.PtrToStringBSTR(DestVarPtr)
-
-        Return Left(SrcDest, OrigSize)
+        Return Latin1.GetString(DestVar, 0, dstLen)
 
     End Function
 End Module
