@@ -75,9 +75,7 @@ Public Class DatToolsTests
         Assert.False(File.Exists(Path.Combine(folder, "evil.txt")))
 
         Dim cat = Unpack()
-        Dim again = Dialogs.Click(form.Button1, cat, "No")
-        Assert.Single(again)
-        Assert.EndsWith("already unpacked. Proceed?", again(0).Replace("allready", "already"))
+        Assert.EndsWith("is allready unpacked. Proceed?", Dialogs.Click(form.Button1, cat, "No").Single())
         Assert.Equal("DAT unpack canceled.", form.ModderStatus.Panels(0).Text)
 
         File.AppendAllText(Path.Combine(unpacked, "readme.txt"), "me")
