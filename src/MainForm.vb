@@ -118,6 +118,7 @@ Public Class MainForm
 
                 x2datar.Seek(x2datarec.StartPosition, 0)
                 If x2datarec.StartPosition + x2datarec.Size > x2datar.Length Then
+                    Filed.Close()
                     MsgBox("File " & outy & " is corrupt, or has invalid entries.", MsgBoxStyle.Critical, "Error")
                     ModderStatus.Panels(0).Text = "DAT unpack failed."
                     Exit For
@@ -168,8 +169,8 @@ Public Class MainForm
             outd = Mid(outy, 1, InStr(outy, ".catd")) & "cat"
             newcat = Mid(outy, 1, InStr(outy, ".catd")) & "dat"
             Dim x2filer As New System.IO.FileStream(outy, FileMode.Open)
-            Dim x2filew As New System.IO.FileStream(outd, FileMode.Create)
-            Dim x2datp As New System.IO.FileStream(newcat, FileMode.Create)
+            Dim x2filew As New System.IO.FileStream(outd & ".tmp", FileMode.Create)
+            Dim x2datp As New System.IO.FileStream(newcat & ".tmp", FileMode.Create)
             encodec = &HDB : Dim stlen As Long = x2filer.Length
             Dim totalstreamd As Object = ""
             Dim i As Object
@@ -233,6 +234,7 @@ Public Class MainForm
                     Next
                     x2datae.Close()
                 Else
+                    x2datae.Close()
                     MsgBox("Incorrect file sizes in " & outy & " specified. You need to rebuild it.", MsgBoxStyle.Critical, "Error")
                     ModderStatus.Panels(0).Text = "DAT repack failed."
                     ModderStatus.Panels(1).Text = ""
@@ -241,6 +243,10 @@ Public Class MainForm
 
             Next
             x2datp.Close()
+            For Each outf As String In {outd, newcat}
+                If ModderStatus.Panels(0).Text <> "DAT repack failed." Then File.Delete(outf) : File.Move(outf & ".tmp", outf)
+                File.Delete(outf & ".tmp")
+            Next
             If ModderStatus.Panels(0).Text <> "DAT repack failed." Then ModderStatus.Panels(0).Text = "DAT repack done."
             ModderStatus.Panels(1).Text = ""
             X2ModderReady()
@@ -298,6 +304,13 @@ Public Class MainForm
         ReDim dcxml(zlength)
         zresult = ZlibNative.uncompress(dcxml, zlength, gzimage, origlen)
         file_stream.Close()
+        ' zlib's adler32 is taken from the gzip frame's time field, which other packers fill
+        ' otherwise: a data check error that still gave the whole length is no fault.
+        If zresult <> Z_OK And (zresult <> Z_DATA_ERROR Or zlength <> UBound(dcxml)) Then
+            MsgBox("File " & file_name & " is corrupt.", MsgBoxStyle.Critical, "Error")
+            ModderStatus.Panels(0).Text = file_name & " decompression failed."
+            Exit Sub
+        End If
         Dim fileheader As String = Chr(dcxml(0)) & Chr(dcxml(1)) & Chr(dcxml(2)) & Chr(dcxml(3)) & Chr(dcxml(4))
 
         If fileheader = "<?xml" Then

@@ -19,7 +19,7 @@ Public Class ZlibNative
     Public Declare Function crc32 Lib "zlib.dll" _
         (ByVal crc As Integer, _
          ByVal src As Byte(), ByVal srcLen As Integer) _
-        As Int64
+        As UInteger
 
     ''' <summary>
     ''' Seed adler32 with 1, unlike crc32.
@@ -27,6 +27,6 @@ Public Class ZlibNative
     Public Declare Function adler32 Lib "zlib.dll" _
         (ByVal crc As Integer, _
          ByVal src As Byte(), ByVal srcLen As Integer) _
-        As Int64
+        As UInteger
 
 End Class

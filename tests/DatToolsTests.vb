@@ -79,8 +79,12 @@ Public Class DatToolsTests
         Assert.Equal("DAT unpack canceled.", form.ModderStatus.Panels(0).Text)
 
         File.AppendAllText(Path.Combine(unpacked, "readme.txt"), "me")
+        File.Copy(short_, Path.Combine(unpacked, "TShips.cat"))
+        File.Copy(Path.ChangeExtension(short_, "dat"), Path.Combine(unpacked, "TShips.dat"))
         Assert.StartsWith("Error: Incorrect file sizes", Dialogs.Click(form.Button2, catd, "OK").Single())
         Assert.Equal("DAT repack failed.", form.ModderStatus.Panels(0).Text)
+        Assert.Equal(File.ReadAllBytes(short_), File.ReadAllBytes(Path.Combine(unpacked, "TShips.cat")))
+        Assert.Equal({CByte(&H52)}, File.ReadAllBytes(Path.Combine(unpacked, "TShips.dat")))
 
         File.Delete(Path.Combine(unpacked, "readme.txt"))
         Dim missing = Dialogs.Click(form.Button5, catd, "OK").Single()

@@ -50,6 +50,12 @@ Public Class PckToolsTests
 
         Assert.Empty(Dialogs.Click(form.Button3, Make("Script.pbd", Pck(Script, &HC8))))
         Assert.Equal(Script, File.ReadAllBytes(Path.Combine(folder, "Script.txt")))
+
+        form.DeleteOriginal.Checked = True
+        Dim whole = Pck(Xml, &HC8)
+        Dim cut = Make("Cut.pck", whole.Take(20).Concat(whole.Skip(whole.Length - 8)).ToArray())
+        Assert.Equal({"Error: File " & cut & " is corrupt."}, Dialogs.Click(form.Button3, cut))
+        Assert.Equal({"Cut.pck"}, Directory.GetFiles(folder, "Cut.*").Select(AddressOf Path.GetFileName))
     End Sub
 
     <Fact>
