@@ -21,7 +21,7 @@ Public Class MainForm
         InitializeComponent()
     End Sub
 
-    Private Sub StatusBar1_PanelClick(ByVal sender As Object, ByVal e As System.Windows.Forms.StatusBarPanelClickEventArgs) Handles ModderStatus.PanelClick
+    Private Sub ModderStatus_PanelClick(ByVal sender As Object, ByVal e As System.Windows.Forms.StatusBarPanelClickEventArgs) Handles ModderStatus.PanelClick
 
     End Sub
 
@@ -465,7 +465,7 @@ Public Class MainForm
     End Sub
 
     Private Sub MainForm_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Click
-        XBInput_TextChanged(sender, e)
+        XBInput_Leave(sender, e)
     End Sub
 
 
@@ -478,7 +478,7 @@ Public Class MainForm
         XBInput.Visible = True
     End Sub
 
-    Private Sub XBInput_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles XBInput.Leave
+    Private Sub XBInput_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles XBInput.Leave
         If XBInput.Visible = True Then
             XBInput.Text = tohex(todec(UCase(XBInput.Text)))
             xc_default = todec(UCase(XBInput.Text))
@@ -487,8 +487,8 @@ Public Class MainForm
         End If
     End Sub
 
-    Private Sub XBInput_KeyPress(ByVal sender As Object, ByVal e As System.EventArgs) Handles XBInput.TabStopChanged
-        XBInput_TextChanged(sender, e)
+    Private Sub XBInput_TabStopChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles XBInput.TabStopChanged
+        XBInput_Leave(sender, e)
     End Sub
 
     Private Function hb(ByVal s As String) As Byte
@@ -703,30 +703,30 @@ Public Class MainForm
     End Sub
 
     Private Sub TabPage2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabPage2.Click
-        XBInput_TextChanged(sender, e)
+        XBInput_Leave(sender, e)
     End Sub
 
     Private Sub TabPage1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabPage1.Click
-        XBInput_TextChanged(sender, e)
+        XBInput_Leave(sender, e)
     End Sub
 
     Private Sub DecompressSafety_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DecompressSafety.CheckedChanged
-        XBInput_TextChanged(sender, e)
+        XBInput_Leave(sender, e)
     End Sub
 
     Private Sub Label2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Label2.Click
-        XBInput_TextChanged(sender, e)
+        XBInput_Leave(sender, e)
     End Sub
 
     Private Sub CompressSafety_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CompressSafety.CheckedChanged
-        XBInput_TextChanged(sender, e)
+        XBInput_Leave(sender, e)
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RepackOption1.CheckedChanged
-        XBInput_TextChanged(sender, e)
+    Private Sub RepackOption1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RepackOption1.CheckedChanged
+        XBInput_Leave(sender, e)
     End Sub
 
     Private Sub DeleteOriginal_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteOriginal.CheckedChanged
-        XBInput_TextChanged(sender, e)
+        XBInput_Leave(sender, e)
     End Sub
 End Class
