@@ -160,17 +160,17 @@ Public Class MainForm
         If OpenCATd.ShowDialog = DialogResult.OK Then
             X2ModderBusy()
             Me.Refresh()
-            Dim newcat, outy, outd As String
+            Dim newdat, outy, newcat As String
             Dim encodec, x2byte As Object
             outy = OpenCATd.FileName
             If RepackOption1.Checked Then
                 RebuildCATd(outy)
             End If
-            outd = Mid(outy, 1, InStr(outy, ".catd")) & "cat"
-            newcat = Mid(outy, 1, InStr(outy, ".catd")) & "dat"
+            newcat = Mid(outy, 1, InStr(outy, ".catd")) & "cat"
+            newdat = Mid(outy, 1, InStr(outy, ".catd")) & "dat"
             Dim x2filer As New System.IO.FileStream(outy, FileMode.Open)
-            Dim x2filew As New System.IO.FileStream(outd & ".tmp", FileMode.Create)
-            Dim x2datp As New System.IO.FileStream(newcat & ".tmp", FileMode.Create)
+            Dim x2filew As New System.IO.FileStream(newcat & ".tmp", FileMode.Create)
+            Dim x2datp As New System.IO.FileStream(newdat & ".tmp", FileMode.Create)
             encodec = &HDB : Dim stlen As Long = x2filer.Length
             Dim totalstreamd As Object = ""
             Dim i As Object
@@ -243,7 +243,7 @@ Public Class MainForm
 
             Next
             x2datp.Close()
-            For Each outf As String In {outd, newcat}
+            For Each outf As String In {newcat, newdat}
                 If ModderStatus.Panels(0).Text <> "DAT repack failed." Then File.Delete(outf) : File.Move(outf & ".tmp", outf)
                 File.Delete(outf & ".tmp")
             Next
