@@ -594,45 +594,45 @@ Public Class MainForm
         x2file.Read(fileAry, 0, filesize)
         x2file.Close()
 
-        Dim SizeSpacer As String = ""
+        Dim CATdText As String = ""
         Dim BuCATd As String = ""
         Dim i As Long
-        SizeSpacer = ""
+        CATdText = ""
         For i = 0 To filesize - 1
-            SizeSpacer = SizeSpacer & Chr(fileAry(i))
+            CATdText = CATdText & Chr(fileAry(i))
         Next
         x2file.Close()
 
-        ReadCATd = New System.IO.StringReader(SizeSpacer)
+        ReadCATd = New System.IO.StringReader(CATdText)
         Dim catline As String = " "
         Dim filesize_s As String = ""
-        Dim IsFileExisting As IO.FileStream
-        Dim fsize As Long = 1
+        Dim EntryFile As IO.FileStream
+        Dim pos As Long = 1
         Dim ccount As Long
 
         Do While Len(catline) <> 0  'enumerates catalog entries
             catline = ReadCATd.ReadLine()
 
-            If Len(catline) > 1 And CBool(fsize > 1) Then
+            If Len(catline) > 1 And CBool(pos > 1) Then
                 catline = Mid(catline, 1, InStr(catline, " ", CompareMethod.Text))
                 Dim entry As String = Mid(FileName, 1, InStrRev(FileName, Path.DirectorySeparatorChar)) & RTrim(catline)
                 If IO.File.Exists(entry) Then
-                    IsFileExisting = New IO.FileStream(entry, IO.FileMode.Open)
+                    EntryFile = New IO.FileStream(entry, IO.FileMode.Open)
                 Else
                     MsgBox(("File " & catline & " does not exist."), MsgBoxStyle.Critical, "Error")
                     ModderStatus.Panels(0).Text = FileName & " rebuid failed."
                     Exit Sub
 
                 End If
-                filesize_s = CStr(IsFileExisting.Length)
-                IsFileExisting.Close()
+                filesize_s = CStr(EntryFile.Length)
+                EntryFile.Close()
             End If
 
             If Len(catline) > 0 Then
                 BuCATd = BuCATd & catline & filesize_s & Chr(13) & Chr(10)
             End If
 
-            fsize = fsize + 1
+            pos = pos + 1
         Loop
 
         filesize = Len(BuCATd)
