@@ -357,9 +357,9 @@ Public Class MainForm
         Dim pcxml As System.Byte()
         Dim zlength, ydestlen As System.Int64
         Dim crx32 As System.Int64
-        Dim gem_pac_file_stream As System.IO.FileStream
+        Dim txt_file_stream As System.IO.FileStream
         Dim serr As System.Int16
-        Dim fdd As Object
+        Dim first_char As Object
         Dim old_file_name, crxstr As String
         Dim pcStream As System.IO.FileStream
 
@@ -369,23 +369,23 @@ Public Class MainForm
         old_file_name = file_name
         ModderStatus.Panels(0).Text = file_name
 
-        Dim gem_pac_body As System.Byte()
+        Dim txt_body As System.Byte()
 
-        gem_pac_file_stream = New System.IO.FileStream(file_name, System.IO.FileMode.Open)
-        ydestlen = gem_pac_file_stream.Length
+        txt_file_stream = New System.IO.FileStream(file_name, System.IO.FileMode.Open)
+        ydestlen = txt_file_stream.Length
         zlength = ydestlen * 1.01 + 12 'estimate compressed data length
-        ReDim gem_pac_body(ydestlen - 1)
+        ReDim txt_body(ydestlen - 1)
         ReDim x2xmlc(zlength) 'oversize stream to fit compressed data
 
         ModderStatus.Panels(1).Text = ydestlen
-        gem_pac_file_stream.Read(gem_pac_body, 0, ydestlen)
-        crx32 = ZlibNative.crc32(0, gem_pac_body, ydestlen)
-        gem_pac_file_stream.Close()
-        serr = ZlibNative.compress2(x2xmlc, zlength, gem_pac_body, ydestlen, 5)
+        txt_file_stream.Read(txt_body, 0, ydestlen)
+        crx32 = ZlibNative.crc32(0, txt_body, ydestlen)
+        txt_file_stream.Close()
+        serr = ZlibNative.compress2(x2xmlc, zlength, txt_body, ydestlen, 5)
         If serr = 0 Then
 
-            fdd = Chr(gem_pac_body(0))
-            If fdd = "/" Then
+            first_char = Chr(txt_body(0))
+            If first_char = "/" Then
                 file_name = Mid(file_name, 1, InStrRev(file_name, ".")) & "pbd"
             Else : file_name = Mid(file_name, 1, InStrRev(file_name, ".")) & "pck"
             End If
