@@ -69,7 +69,7 @@ Public Class MainForm
 
             Do While Len(datp) <> 0  'enumerates catalog entries
                 datp = reader.ReadLine()
-                If Len(datp) > 1 And CBool(pos > 1) Then
+                If Len(datp) > 1 And pos > 1 Then
                     datsize = Mid(datp, InStr(datp, " ", CompareMethod.Text))
                     x2datarec = New datrec
                     datp = Mid(datp, 1, InStr(datp, " ", CompareMethod.Text) - 1)
@@ -109,14 +109,14 @@ Public Class MainForm
                 End If
 
                 If File.Exists(datp & "\" & x2datarec.FileName) And OverWriteAll = 0 Then
-                    OverWriteAll = MsgBox(("The file " & datp & "dat is allready unpacked. Proceed?"), MsgBoxStyle.YesNo, "Attention!")
+                    OverWriteAll = MsgBox("The file " & datp & "dat is allready unpacked. Proceed?", MsgBoxStyle.YesNo, "Attention!")
                 End If
                 If OverWriteAll = MsgBoxResult.No Then
                     Exit For
                 End If
                 Dim Filed As New System.IO.FileStream(datp & "\" & x2datarec.FileName, IO.FileMode.Create)
 
-                x2datar.Seek(x2datarec.StartPosition, 0)
+                x2datar.Seek(x2datarec.StartPosition, SeekOrigin.Begin)
                 If x2datarec.StartPosition + x2datarec.Size > x2datar.Length Then
                     Filed.Close()
                     MsgBox("File " & outy & " is corrupt, or has invalid entries.", MsgBoxStyle.Critical, "Error")
@@ -202,7 +202,7 @@ Public Class MainForm
 
             Do While Len(datp) <> 0  'enumerates catalog entries
                 datp = reader.ReadLine()
-                If Len(datp) > 1 And CBool(pos > 1) Then
+                If Len(datp) > 1 And pos > 1 Then
                     datsize = Mid(datp, InStr(datp, " ", CompareMethod.Text))
                     x2datarec = New datrec
                     datp = Mid(datp, 1, InStr(datp, " ", CompareMethod.Text) - 1)
@@ -320,7 +320,7 @@ Public Class MainForm
 
         If DecompressSafety.Checked = True Then
             If File.Exists(file_name) Then
-                xmlfilep = MsgBox(("The file " & file_name & " already exists. Overwrite?"), MsgBoxStyle.YesNo, "Attention!")
+                xmlfilep = MsgBox("The file " & file_name & " already exists. Overwrite?", MsgBoxStyle.YesNo, "Attention!")
             Else : xmlfilep = MsgBoxResult.Yes
             End If
         Else
@@ -382,7 +382,7 @@ Public Class MainForm
         crx32 = ZlibNative.crc32(0, txt_body, ydestlen)
         txt_file_stream.Close()
         serr = ZlibNative.compress2(x2xmlc, zlength, txt_body, ydestlen, 5)
-        If serr = 0 Then
+        If serr = Z_OK Then
 
             first_char = Chr(txt_body(0))
             If first_char = "/" Then
@@ -393,7 +393,7 @@ Public Class MainForm
             Dim fileBoth As Integer
             If CompressSafety.Checked = True Then
                 If File.Exists(file_name) Then
-                    fileBoth = MsgBox(("The file " & file_name & " already exists. Overwrite?"), MsgBoxStyle.YesNo, "Attention!")
+                    fileBoth = MsgBox("The file " & file_name & " already exists. Overwrite?", MsgBoxStyle.YesNo, "Attention!")
                 Else : fileBoth = MsgBoxResult.Yes
                 End If
             Else
@@ -597,11 +597,9 @@ Public Class MainForm
         Dim CATdText As String = ""
         Dim BuCATd As String = ""
         Dim i As Long
-        CATdText = ""
         For i = 0 To filesize - 1
             CATdText = CATdText & Chr(fileAry(i))
         Next
-        x2file.Close()
 
         ReadCATd = New System.IO.StringReader(CATdText)
         Dim catline As String = " "
@@ -613,13 +611,13 @@ Public Class MainForm
         Do While Len(catline) <> 0  'enumerates catalog entries
             catline = ReadCATd.ReadLine()
 
-            If Len(catline) > 1 And CBool(pos > 1) Then
+            If Len(catline) > 1 And pos > 1 Then
                 catline = Mid(catline, 1, InStr(catline, " ", CompareMethod.Text))
                 Dim entry As String = Mid(FileName, 1, InStrRev(FileName, Path.DirectorySeparatorChar)) & RTrim(catline)
                 If IO.File.Exists(entry) Then
                     EntryFile = New IO.FileStream(entry, IO.FileMode.Open)
                 Else
-                    MsgBox(("File " & catline & " does not exist."), MsgBoxStyle.Critical, "Error")
+                    MsgBox("File " & catline & " does not exist.", MsgBoxStyle.Critical, "Error")
                     ModderStatus.Panels(0).Text = FileName & " rebuid failed."
                     Exit Sub
 
@@ -668,7 +666,7 @@ Public Class MainForm
                 FileExt = Mid(FileData(i), InStrRev(FileData(i), "."))
                 FileExt = FileExt.ToUpper
                 If FileExt = ".PCK" Or FileExt = ".PBD" Then
-                    Decompress_PCK((FileData(i)))
+                    Decompress_PCK(FileData(i))
                 End If
             Next
 
